@@ -6,8 +6,9 @@
 Public Class formEditCMD
 
     Private Sub btnCMDOK_Click(sender As System.Object, e As System.EventArgs) Handles btnCMDOK.Click
-        ' The box shows lines with CR LF; the table goes to the device with a bare CR.
-        Form1.sCOMSENDBUF = tbxCMDStrCheck.Text.Replace(vbCrLf, vbCr)
+        ' The box shows lines with CR LF (a bare LF when typed under Mono); the table goes to the
+        ' device with a bare CR.
+        Form1.sCOMSENDBUF = tbxCMDStrCheck.Text.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr)
         Form1.bPreviewCMDFlag = 1
         Me.Close()
     End Sub

@@ -13,7 +13,7 @@ stubs:
 	gcc -O2 -o $(STUBS)/ecat2610-device stubs/ecat2610-device.c
 
 test: stubs
-	LD_LIBRARY_PATH=$(STUBS) xvfb-run -a dotnet test tests/ECAT2610Configurator.Tests.vbproj
+	LD_LIBRARY_PATH=$(STUBS) MONO_IOMAP=all xvfb-run -a dotnet test tests/ECAT2610Configurator.Tests.vbproj
 
 # The device stand-in serves COM1 in the program's folder while the configurator runs.
 run: build stubs

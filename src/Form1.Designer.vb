@@ -401,6 +401,7 @@ Partial Class Form1
         '
         'dvgProperty
         '
+        Me.dvgProperty.AllowUserToAddRows = False
         Me.dvgProperty.BorderStyle = System.Windows.Forms.BorderStyle.None
         Me.dvgProperty.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.dvgProperty.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colPropertyName, Me.colPropertyValue})

@@ -195,7 +195,7 @@ Public Class Form1
 
 
     Private Sub dvgProperty_EditingControlShowing(sender As Object, _
-      e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs)
+      e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dvgProperty.EditingControlShowing
 
         ' Character limits per row: 3 for Net ID and PDO address, 5 for address, 2 for length and
         ' update mode, 4 for delay. The range checks follow in dvgProperty_CellEndEdit.
@@ -383,6 +383,7 @@ Public Class Form1
         bFromLoadFlag = True
         btnReset_Click(sender, e)
         sUnDOFolderPath = Application.StartupPath + "\" + "Undo"
+        IO.Directory.CreateDirectory(sUnDOFolderPath)
         u16UnDOIndex = 0
 
     End Sub
@@ -861,7 +862,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub tvPDOInfo_NodeMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+    Private Sub tvPDOInfo_NodeMouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvPDOInfo.NodeMouseDoubleClick
         tvPDOInfo.LabelEdit = True
         tvPDOInfo.SelectedNode.BeginEdit()
     End Sub
@@ -1069,8 +1070,10 @@ Public Class Form1
             nRead = GetPrivateProfileString(KeyName, "CMDDelay", DefaultVal, ModbsuCMDINI, 255, sFileName)
             sModCMDInfo(n)._iCMDDelay = Val(ModbsuCMDINI)
 
-            If (sModCMDInfo(n)._iCMDDelay > 0) Then
+            If (sModCMDInfo(n)._iCMDDelay > 0 And sModCMDInfo(n)._iCMDDelay < 256) Then
                 iCMDDelayIndex = iCMDDelayIndex + 1
+            ElseIf (sModCMDInfo(n)._iCMDDelay > 255 And sModCMDInfo(n)._iCMDDelay <= 2000) Then
+                iCMDDelayIndex = iCMDDelayIndex + CInt(Math.Ceiling(sModCMDInfo(n)._iCMDDelay / 100))
             End If
 
             If (sModCMDInfo(n)._bDataDir <> 0) Then

@@ -1289,6 +1289,7 @@ Public Class Form1
             MsgBox("Download the default setting ")
             If (btnConnect.Text = "&Connect") Then
                 MsgBox("Fail, Console port can't open")
+                bPreviewCMDFlag = 2
                 DownloadToolStripMenuItem.Enabled = True
             Else
                 bPreviewCMDFlag = 1

@@ -149,8 +149,9 @@ Public Class Form1
 
     ''' <summary>
     ''' Clamps edited values. Net ID must be 1–248, else 1; address 0–65535, else 0. Length is 1 for
-    ''' functions 05 and 06, and 1–20 for 16 (out of range becomes 20). Delay is at most 2000 ms,
-    ''' the largest the download splits.
+    ''' functions 05 and 06, at least 1 for 15, and 1–20 for 16 (out of range becomes 20), checked
+    ''' when the length or the function is edited. Delay is at most 2000 ms, the largest the
+    ''' download splits.
     ''' </summary>
     Private Sub dvgProperty_CellEndEdit(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dvgProperty.CellEndEdit
         Dim dvgObject As DataGridView = CType(sender, DataGridView)
@@ -165,10 +166,13 @@ Public Class Form1
                 If (Val(dvgProperty.Item(1, 2).Value) < 0 Or Val(dvgProperty.Item(1, 2).Value) > 65535) Then
                     dvgProperty.Item(1, 2).Value = "00000"
                 End If
-            Case ROWINDEX_MODBUS_LEN
+            Case ROWINDEX_MODBUS_LEN, ROWINDEX_MODBUS_FUNNO
                 For i = 0 To 7
                     If (sModbusFunStr(i) = CType(dvgProperty.Item(1, 1).Value, String)) Then
                         If (i = MODBUS_FC06 Or i = MODBUS_FC05) Then
+                            dvgProperty.Item(1, 3).Value = "1"
+                        End If
+                        If (i = MODBUS_FC15 And Val(dvgProperty.Item(1, 3).Value) < 1) Then
                             dvgProperty.Item(1, 3).Value = "1"
                         End If
                         If (i = MODBUS_FC16) Then
@@ -722,7 +726,7 @@ Public Class Form1
         ElseIf (bFunCode = MODBUS_FC16) Then
             ' Register writes carry a byte count of two per register followed by zero data bytes;
             ' 3 registers give " 06" and six "00". dvgProperty_CellEndEdit keeps the length at
-            ' 1–20 when it is edited with function 16 selected, so the count stays at most 40.
+            ' 1–20 when it or the function is edited with 16 selected, so the count is at most 40.
             ModbusArray(6) = CByte(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_LEN).Value * 2)
             ModbusCMDStr = ModbusCMDStr + " " + Hex0(CType(ModbusArray(6), Byte))
             For n = 0 To CType(ModbusArray(6) - 1, Byte) Step 1
@@ -1387,7 +1391,7 @@ Public Class Form1
         xmlIndexElem.InnerText = "#x1A00"
         xmlPDOElem.AppendChild(xmlIndexElem)
         xmlNameElem = xmlDocc.CreateElement("Name")
-        xmlNameElem.SetAttribute("Lcld", "1033")
+        xmlNameElem.SetAttribute("LcId", "1033")
         xmlNameElem.InnerText = "TxPdo"
         xmlPDOElem.AppendChild(xmlNameElem)
         For i = 0 To (iTXPDOIndex - 1) Step 1
@@ -1638,7 +1642,7 @@ Public Class Form1
         xmlIndexElem.InnerText = "#x1600"
         xmlPDOElem.AppendChild(xmlIndexElem)
         xmlNameElem = xmlDocc.CreateElement("Name")
-        xmlNameElem.SetAttribute("Lcld", "1033")
+        xmlNameElem.SetAttribute("LcId", "1033")
         xmlNameElem.InnerText = "RxPdo"
         xmlPDOElem.AppendChild(xmlNameElem)
         For i = 0 To (iRXPDOIndex - 1) Step 1
@@ -1876,7 +1880,7 @@ Public Class Form1
 
         ' Applies when there are no RxPDO commands (only the two fixed slots) but at least one
         ' delay line. Two extra 16-bit "(DBP)" slots are added after the fixed ones: subindexes 3
-        ' and 4 in word mode, 5 to 8 in byte mode.
+        ' and 4 as UINT in word mode, 5 to 8 as BYTE in byte mode.
         If (iRXPDOIndex = 2 And iCMDDelayIndex > 0) Then
             If (u8PDOSize = 1) Then
 
@@ -1946,7 +1950,7 @@ Public Class Form1
                 xmlNameSurNode.SetAttribute("LcId", "1033")
 
                 xmlDTyeElem = xmlDocc.CreateElement("DataType")
-                xmlDTyeElem.InnerText = "UINT"
+                xmlDTyeElem.InnerText = "BYTE"
                 xmlDSurElem.AppendChild(xmlIndexElem)
                 xmlDSurElem.AppendChild(xmlDScrElem)
                 xmlDSurElem.AppendChild(xmlDStbElem)
@@ -1970,7 +1974,7 @@ Public Class Form1
                 xmlNameSurNode.SetAttribute("LcId", "1033")
 
                 xmlDTyeElem = xmlDocc.CreateElement("DataType")
-                xmlDTyeElem.InnerText = "UINT"
+                xmlDTyeElem.InnerText = "BYTE"
                 xmlDSurElem.AppendChild(xmlIndexElem)
                 xmlDSurElem.AppendChild(xmlDScrElem)
                 xmlDSurElem.AppendChild(xmlDStbElem)
@@ -1994,7 +1998,7 @@ Public Class Form1
                 xmlNameSurNode.SetAttribute("LcId", "1033")
 
                 xmlDTyeElem = xmlDocc.CreateElement("DataType")
-                xmlDTyeElem.InnerText = "UINT"
+                xmlDTyeElem.InnerText = "BYTE"
                 xmlDSurElem.AppendChild(xmlIndexElem)
                 xmlDSurElem.AppendChild(xmlDScrElem)
                 xmlDSurElem.AppendChild(xmlDStbElem)
@@ -2018,7 +2022,7 @@ Public Class Form1
                 xmlNameSurNode.SetAttribute("LcId", "1033")
 
                 xmlDTyeElem = xmlDocc.CreateElement("DataType")
-                xmlDTyeElem.InnerText = "UINT"
+                xmlDTyeElem.InnerText = "BYTE"
                 xmlDSurElem.AppendChild(xmlIndexElem)
                 xmlDSurElem.AppendChild(xmlDScrElem)
                 xmlDSurElem.AppendChild(xmlDStbElem)

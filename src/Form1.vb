@@ -148,7 +148,8 @@ Public Class Form1
     Private WithEvents EditingControl As DataGridViewTextBoxEditingControl
 
     ''' <summary>
-    ''' Clamps edited values. Net ID must be 1–248, else 1; address 0–65535, else 0. Length is 1 for
+    ''' Clamps edited values. An emptied cell becomes 0 first, as the entry is built from numbers.
+    ''' Net ID must be 1–248, else 1; address 0–65535, else 0. Length is 1 for
     ''' functions 05 and 06, at least 1 for 15, and 1–20 for 16 (out of range becomes 20), checked
     ''' when the length or the function is edited. Delay is at most 2000 ms, the largest the
     ''' download splits.
@@ -157,6 +158,9 @@ Public Class Form1
         Dim dvgObject As DataGridView = CType(sender, DataGridView)
         Dim i As UInt16
 
+        If (CStr(dvgProperty.CurrentCell.Value) = "") Then
+            dvgProperty.CurrentCell.Value = "0"
+        End If
         Select Case dvgProperty.CurrentCell.RowIndex
             Case ROWINDEX_MODBUS_NETID
                 If (Val(dvgProperty.Item(1, 0).Value) < 1 Or Val(dvgProperty.Item(1, 0).Value) > 248) Then

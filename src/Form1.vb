@@ -29,8 +29,7 @@ Public Class Form1
     Const COLINDEX_VALUE As Byte = 1
 
     ''' <summary>
-    ''' Grid row of each property. SoftwareInit creates the rows in this order, and
-    ''' dvgProperty_CellEndEdit addresses the same rows by number.
+    ''' Grid row of each property. SoftwareInit creates the rows in this order.
     ''' </summary>
     Const ROWINDEX_MODBUS_NETID As Byte = 0
     Const ROWINDEX_MODBUS_FUNNO As Byte = 1
@@ -155,7 +154,6 @@ Public Class Form1
     ''' download splits.
     ''' </summary>
     Private Sub dvgProperty_CellEndEdit(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dvgProperty.CellEndEdit
-        Dim dvgObject As DataGridView = CType(sender, DataGridView)
         Dim i As UInt16
 
         If (CStr(dvgProperty.CurrentCell.Value) = "") Then
@@ -163,33 +161,33 @@ Public Class Form1
         End If
         Select Case dvgProperty.CurrentCell.RowIndex
             Case ROWINDEX_MODBUS_NETID
-                If (Val(dvgProperty.Item(1, 0).Value) < 1 Or Val(dvgProperty.Item(1, 0).Value) > 248) Then
-                    dvgProperty.Item(1, 0).Value = "1"
+                If (Val(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_NETID).Value) < 1 Or Val(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_NETID).Value) > 248) Then
+                    dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_NETID).Value = "1"
                 End If
             Case ROWINDEX_MODBUS_ADDR
-                If (Val(dvgProperty.Item(1, 2).Value) < 0 Or Val(dvgProperty.Item(1, 2).Value) > 65535) Then
-                    dvgProperty.Item(1, 2).Value = "00000"
+                If (Val(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_ADDR).Value) < 0 Or Val(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_ADDR).Value) > 65535) Then
+                    dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_ADDR).Value = "00000"
                 End If
             Case ROWINDEX_MODBUS_LEN, ROWINDEX_MODBUS_FUNNO
-                For i = 0 To 7
-                    If (sModbusFunStr(i) = CType(dvgProperty.Item(1, 1).Value, String)) Then
+                For i = 0 To MODBUS_FC16
+                    If (sModbusFunStr(i) = CType(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_FUNNO).Value, String)) Then
                         If (i = MODBUS_FC06 Or i = MODBUS_FC05) Then
-                            dvgProperty.Item(1, 3).Value = "1"
+                            dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_LEN).Value = "1"
                         End If
-                        If (i = MODBUS_FC15 And Val(dvgProperty.Item(1, 3).Value) < 1) Then
-                            dvgProperty.Item(1, 3).Value = "1"
+                        If (i = MODBUS_FC15 And Val(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_LEN).Value) < 1) Then
+                            dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_LEN).Value = "1"
                         End If
                         If (i = MODBUS_FC16) Then
-                            If (Val(dvgProperty.Item(1, 3).Value) < 1 Or Val(dvgProperty.Item(1, 3).Value) > 20) Then
-                                dvgProperty.Item(1, 3).Value = "20"
+                            If (Val(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_LEN).Value) < 1 Or Val(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_LEN).Value) > 20) Then
+                                dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_LEN).Value = "20"
                             End If
                         End If
                     End If
                 Next
 
             Case ROWINDEX_MODBUS_DELAY
-                If (Val(dvgProperty.Item(1, 10).Value) > 2000) Then
-                    dvgProperty.Item(1, 10).Value = "2000"
+                If (Val(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_DELAY).Value) > 2000) Then
+                    dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_DELAY).Value = "2000"
                 End If
         End Select
 
@@ -259,7 +257,7 @@ Public Class Form1
 
 
         Select Case dvgProperty.CurrentCell.ColumnIndex
-            Case 1
+            Case COLINDEX_VALUE
                 Select Case dvgProperty.CurrentCell.RowIndex
 
 
@@ -299,8 +297,7 @@ Public Class Form1
         tvPDOInfo.Nodes(0).Nodes(1).Nodes.Add("2610CTL1")
 
 
-        ' The row order here must match the ROWINDEX_* constants and the literal row numbers used
-        ' in dvgProperty_CellEndEdit.
+        ' The row order here must match the ROWINDEX_* constants.
         dvgProperty.RowCount = 11
         dvgProperty.Item(COLINDEX_NAME, ROWINDEX_MODBUS_NETID).Value = "Net ID(1-248)"
         dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_NETID).Value = "1"
@@ -325,7 +322,7 @@ Public Class Form1
         dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_LEN).Value = "1"
 
         dvgProperty.Item(COLINDEX_NAME, ROWINDEX_MODBUS_DATATYPE).Value = "Data Type"
-        dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_DATATYPE).Value = sModbusDataType(0)
+        dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_DATATYPE).Value = sModbusDataType(ESI_PDO_DATATYPE_BYTE)
         dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_DATATYPE).ReadOnly = True
 
         dvgProperty.Item(COLINDEX_NAME, ROWINDEX_MODBUS_DATADIR).Value = "Data Direction"
@@ -385,7 +382,7 @@ Public Class Form1
     ''' </summary>
     Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         dvgProperty.DefaultCellStyle.Font = New System.Drawing.Font("Noto Sans SemCond", 9)
-        cbxPDODataType.SelectedIndex = 1
+        cbxPDODataType.SelectedIndex = ESI_PDO_DATATYPE_WORD
         SoftwareInit()
         UpdateModbusCMDTable()
         bFromLoadFlag = True
@@ -435,7 +432,7 @@ Public Class Form1
         Dim i As System.Int32
         i = strText.IndexOf(strKey)
         If i >= 0 Then
-            i = i + 5
+            i = i + strKey.Length
             FirmwareVer = strText.Substring(i, 4)
             ToolStripStatusLabel2.Text = "Firmware Version:" + FirmwareVer
             sFWVer = FirmwareVer

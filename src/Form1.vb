@@ -291,10 +291,10 @@ Public Class Form1
         tvPDOInfo.Nodes.Add("ECAT-2610 Communicator - Slave")
         tvPDOInfo.Nodes(0).Nodes.Add("TxPDO")
         tvPDOInfo.Nodes(0).Nodes.Add("RxPDO")
-        tvPDOInfo.Nodes(0).Nodes(0).Nodes.Add("2610SYS0")
-        tvPDOInfo.Nodes(0).Nodes(0).Nodes.Add("2610SYS1")
-        tvPDOInfo.Nodes(0).Nodes(1).Nodes.Add("2610CTL0")
-        tvPDOInfo.Nodes(0).Nodes(1).Nodes.Add("2610CTL1")
+        tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes.Add("2610SYS0")
+        tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes.Add("2610SYS1")
+        tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes.Add("2610CTL0")
+        tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes.Add("2610CTL1")
 
 
         ' The row order here must match the ROWINDEX_* constants.
@@ -562,33 +562,32 @@ Public Class Form1
 
         If (bDataDir = 0) Then
             For i = 0 To u16PDOSizeOfWord - 1
-                ' TREE_TXNODE_INDEX is 0 and selects the root node here; the second index picks
-                ' TxPDO (0) or RxPDO (1). Nodes(iTXPDOIndex + i) finds the new node only because
-                ' the child count of the group equals the slot counter. The two fixed nodes fill
+                ' Nodes(iTXPDOIndex + i) finds the new node only because the child count of the
+                ' group equals the slot counter. The two fixed nodes fill
                 ' slots 0 and 1, and each added node takes the next slot, so nothing else may add
                 ' or remove children of these groups.
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes.Add("IN" + Hex0(iTXPDOIndex + i))   'Tx PDO
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("NET ID =" & bNetD)
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Function Code =" & bFunNum)
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Address =" & iAddr)
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Length =" & iDataLen)
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Update Mode = 0x" + Hex0(iUpdateMode))
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("CMDX = 0x" + Hex0(bCMDX))
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Raw Data=" + ModbusCMDStr)
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Delay=" & bCMDDelay)
+                tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes.Add("IN" + Hex0(iTXPDOIndex + i))   'Tx PDO
+                tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("NET ID =" & bNetD)
+                tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Function Code =" & bFunNum)
+                tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Address =" & iAddr)
+                tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Length =" & iDataLen)
+                tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Update Mode = 0x" + Hex0(iUpdateMode))
+                tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("CMDX = 0x" + Hex0(bCMDX))
+                tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Raw Data=" + ModbusCMDStr)
+                tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Delay=" & bCMDDelay)
             Next
             iTXPDOIndex = iTXPDOIndex + u16PDOSizeOfWord
         Else
             For i = 0 To u16PDOSizeOfWord - 1
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes.Add("OUT" + Hex0(iRXPDOIndex + i))  'Rx PDO
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("NET ID=" & bNetD)
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Function Code =" & bFunNum)
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Address =" & iAddr)
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Length =" & iDataLen)
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Update Mode = 0x" + Hex0(iUpdateMode))
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("CMDX = 0x" + Hex0(bCMDX))
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Raw Data=" + ModbusCMDStr)
-                tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Delay=" & bCMDDelay)
+                tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes.Add("OUT" + Hex0(iRXPDOIndex + i))  'Rx PDO
+                tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("NET ID=" & bNetD)
+                tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Function Code =" & bFunNum)
+                tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Address =" & iAddr)
+                tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Length =" & iDataLen)
+                tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Update Mode = 0x" + Hex0(iUpdateMode))
+                tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("CMDX = 0x" + Hex0(bCMDX))
+                tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Raw Data=" + ModbusCMDStr)
+                tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Delay=" & bCMDDelay)
             Next
             iRXPDOIndex = iRXPDOIndex + u16PDOSizeOfWord
         End If
@@ -1090,18 +1089,18 @@ Public Class Form1
                     ' which matches because the counters advance exactly as when the entries were
                     ' added.
                     If sContent.Replace(vbNullChar, "") = "" Then
-                        tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes.Add("OUT" + Hex0(CType(iRXPDOIndex + i, Byte)))
+                        tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes.Add("OUT" + Hex0(CType(iRXPDOIndex + i, Byte)))
                     Else
-                        tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes.Add(sContent.Replace(vbNullChar, ""))
+                        tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes.Add(sContent.Replace(vbNullChar, ""))
                     End If
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("NET ID=" & sModCMDInfo(n)._bNetID)
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Function Code =" & sModCMDInfo(n)._bFunctionNo)
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Address =" & sModCMDInfo(n)._iModAddr)
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Length =" & sModCMDInfo(n)._iLen)
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Update Mode =0x" + Hex0(sModCMDInfo(n)._iUpdateMode))
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("CMDX =0x" + Hex0(sModCMDInfo(n)._iCMDX))
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Raw Data=" + sModCMDInfo(n)._sModbusCMD)
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(1).Nodes(iRXPDOIndex + i).Nodes.Add("Delay=" & sModCMDInfo(n)._iCMDDelay)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("NET ID=" & sModCMDInfo(n)._bNetID)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Function Code =" & sModCMDInfo(n)._bFunctionNo)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Address =" & sModCMDInfo(n)._iModAddr)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Length =" & sModCMDInfo(n)._iLen)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Update Mode =0x" + Hex0(sModCMDInfo(n)._iUpdateMode))
+                    tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("CMDX =0x" + Hex0(sModCMDInfo(n)._iCMDX))
+                    tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Raw Data=" + sModCMDInfo(n)._sModbusCMD)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(iRXPDOIndex + i).Nodes.Add("Delay=" & sModCMDInfo(n)._iCMDDelay)
                 Next
                 iRXPDOIndex = iRXPDOIndex + sModCMDInfo(n)._iPDOSizeOfWord
             Else
@@ -1110,18 +1109,18 @@ Public Class Form1
                     DefaultVal = ""
                     nRead = GetPrivateProfileString(KeyName, "IN" + Hex0(CType(iTXPDOIndex + i, Byte)), DefaultVal, sContent, 255, sFileName)
                     If sContent.Replace(vbNullChar, "") = "" Then
-                        tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes.Add("IN" + Hex0(CType(iTXPDOIndex + i, Byte)))
+                        tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes.Add("IN" + Hex0(CType(iTXPDOIndex + i, Byte)))
                     Else
-                        tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes.Add(sContent.Replace(vbNullChar, ""))
+                        tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes.Add(sContent.Replace(vbNullChar, ""))
                     End If
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("NET ID =" & sModCMDInfo(n)._bNetID)
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Function Code =" & sModCMDInfo(n)._bFunctionNo)
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Address =" & sModCMDInfo(n)._iModAddr)
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Length =" & sModCMDInfo(n)._iLen)
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Update Mode =0x" + Hex0(sModCMDInfo(n)._iUpdateMode))
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("CMDX =0x" + Hex0(sModCMDInfo(n)._iCMDX))
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Raw Data=" + sModCMDInfo(n)._sModbusCMD)
-                    tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(0).Nodes(iTXPDOIndex + i).Nodes.Add("Delay=" & sModCMDInfo(n)._iCMDDelay)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("NET ID =" & sModCMDInfo(n)._bNetID)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Function Code =" & sModCMDInfo(n)._bFunctionNo)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Address =" & sModCMDInfo(n)._iModAddr)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Length =" & sModCMDInfo(n)._iLen)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Update Mode =0x" + Hex0(sModCMDInfo(n)._iUpdateMode))
+                    tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("CMDX =0x" + Hex0(sModCMDInfo(n)._iCMDX))
+                    tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Raw Data=" + sModCMDInfo(n)._sModbusCMD)
+                    tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(iTXPDOIndex + i).Nodes.Add("Delay=" & sModCMDInfo(n)._iCMDDelay)
                 Next
                 iTXPDOIndex = iTXPDOIndex + sModCMDInfo(n)._iPDOSizeOfWord
             End If
@@ -1217,12 +1216,12 @@ Public Class Form1
         For i = 0 To (iTXPDOIndex - 1) Step 1
             KeyName = "TXPDONAME"
             KeySetting = "IN" + Hex0(CType(i, Byte))
-            nWrite = WritePrivateProfileString(KeyName, KeySetting, tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(TREE_TXNODE_INDEX).Nodes(i).Text, sFileName)
+            nWrite = WritePrivateProfileString(KeyName, KeySetting, tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(i).Text, sFileName)
         Next
         For i = 0 To (iRXPDOIndex - 1) Step 1
             KeyName = "RXPDONAME"
             KeySetting = "OUT" + Hex0(CType(i, Byte))
-            nWrite = WritePrivateProfileString(KeyName, KeySetting, tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(TREE_RXNODE_INDEX).Nodes(i).Text, sFileName)
+            nWrite = WritePrivateProfileString(KeyName, KeySetting, tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(i).Text, sFileName)
         Next
     End Sub
     Private Sub DownloadToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles DownloadToolStripMenuItem.Click
@@ -1411,7 +1410,7 @@ Public Class Form1
                 xmlDStbElem.InnerText = sPDOSize
 
                 xmlNameSurNode = xmlDocc.CreateElement("Name")
-                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(0).Nodes(0).Nodes(i).Text
+                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(i).Text
                 xmlNameSurNode.SetAttribute("LcId", "1033")
 
                 xmlDTyeElem = xmlDocc.CreateElement("DataType")
@@ -1450,7 +1449,7 @@ Public Class Form1
                 xmlDStbElem.InnerText = sPDOSize
 
                 xmlNameSurNode = xmlDocc.CreateElement("Name")
-                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(0).Nodes(0).Nodes(i).Text + "_L"
+                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(i).Text + "_L"
                 xmlNameSurNode.SetAttribute("LcId", "1033")
 
                 xmlDTyeElem = xmlDocc.CreateElement("DataType")
@@ -1486,7 +1485,7 @@ Public Class Form1
                 xmlDStbElem.InnerText = sPDOSize
 
                 xmlNameSurNode = xmlDocc.CreateElement("Name")
-                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(0).Nodes(0).Nodes(i).Text + "_H"
+                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(i).Text + "_H"
                 xmlNameSurNode.SetAttribute("LcId", "1033")
 
                 xmlDTyeElem = xmlDocc.CreateElement("DataType")
@@ -1662,7 +1661,7 @@ Public Class Form1
                 xmlDStbElem.InnerText = sPDOSize
 
                 xmlNameSurNode = xmlDocc.CreateElement("Name")
-                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(TREE_RXNODE_INDEX).Nodes(i).Text
+                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(i).Text
                 xmlNameSurNode.SetAttribute("LcId", "1033")
 
                 xmlDTyeElem = xmlDocc.CreateElement("DataType")
@@ -1699,7 +1698,7 @@ Public Class Form1
                 xmlDStbElem.InnerText = sPDOSize
 
                 xmlNameSurNode = xmlDocc.CreateElement("Name")
-                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(TREE_RXNODE_INDEX).Nodes(i).Text + "_L"
+                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(i).Text + "_L"
                 xmlNameSurNode.SetAttribute("LcId", "1033")
 
                 xmlDTyeElem = xmlDocc.CreateElement("DataType")
@@ -1735,7 +1734,7 @@ Public Class Form1
                 xmlDStbElem.InnerText = sPDOSize
 
                 xmlNameSurNode = xmlDocc.CreateElement("Name")
-                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(TREE_TXNODE_INDEX).Nodes(TREE_RXNODE_INDEX).Nodes(i).Text + "_H"
+                xmlNameSurNode.InnerText = tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(i).Text + "_H"
                 xmlNameSurNode.SetAttribute("LcId", "1033")
 
                 xmlDTyeElem = xmlDocc.CreateElement("DataType")

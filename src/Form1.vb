@@ -405,7 +405,7 @@ Public Class Form1
             If ECAT2610Console.BytesToRead > 0 Then
                 ' The 100 ms pause lets the rest of a reply arrive, so it is read in one piece.
                 Threading.Thread.Sleep(100)
-                strRead = ECAT2610Console.ReadExisting().ToString()
+                strRead = ECAT2610Console.ReadExisting()
                 ECAT2610Console.DiscardInBuffer()
                 tbxComMessage.Text = tbxComMessage.Text + strRead
                 ' The firmware version is looked for once per connection; btnConnect_Click clears
@@ -712,26 +712,26 @@ Public Class Form1
         ' Frame as text, two hex digits per byte: net ID, function code, address high and low,
         ' then length high and low. Example: net ID 1, function 03, address 100 and length 2 give
         ' "01 03 00 64 00 02".
-        ModbusCMDStr = Hex0(CType(ModbusArray(0), Byte)) + " " + Hex0(CType(ModbusArray(1), Byte)) + " " + Hex0(CType(ModbusArray(2), Byte)) + " " + Hex0(CType(ModbusArray(3), Byte)) + " " + Hex0(CType(ModbusArray(4), Byte)) + " " + Hex0(CType(ModbusArray(5), Byte))
+        ModbusCMDStr = Hex0(ModbusArray(0)) + " " + Hex0(ModbusArray(1)) + " " + Hex0(ModbusArray(2)) + " " + Hex0(ModbusArray(3)) + " " + Hex0(ModbusArray(4)) + " " + Hex0(ModbusArray(5))
 
         If (bFunCode = MODBUS_FC15) Then
             ' Coil writes carry a byte count of ceil(length / 8) followed by that many zero data
             ' bytes; 10 coils give " 02 00 00".
             ModbusArray(6) = CByte(Math.Ceiling(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_LEN).Value / 8))
-            ModbusCMDStr = ModbusCMDStr + " " + Hex0(CType(ModbusArray(6), Byte))
+            ModbusCMDStr = ModbusCMDStr + " " + Hex0(ModbusArray(6))
             For n = 0 To CType(ModbusArray(6) - 1, Byte) Step 1
                 ModbusArray(7 + n) = 0       'ModbusArray(7 to ..) Force Data
-                ModbusCMDStr = ModbusCMDStr + " " + Hex0(CType(ModbusArray(7 + n), Byte))
+                ModbusCMDStr = ModbusCMDStr + " " + Hex0(ModbusArray(7 + n))
             Next
         ElseIf (bFunCode = MODBUS_FC16) Then
             ' Register writes carry a byte count of two per register followed by zero data bytes;
             ' 3 registers give " 06" and six "00". dvgProperty_CellEndEdit keeps the length at
             ' 1–20 when it or the function is edited with 16 selected, so the count is at most 40.
             ModbusArray(6) = CByte(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_LEN).Value * 2)
-            ModbusCMDStr = ModbusCMDStr + " " + Hex0(CType(ModbusArray(6), Byte))
+            ModbusCMDStr = ModbusCMDStr + " " + Hex0(ModbusArray(6))
             For n = 0 To CType(ModbusArray(6) - 1, Byte) Step 1
                 ModbusArray(7 + n) = 0       'ModbusArray(7 to ..) Force Data
-                ModbusCMDStr = ModbusCMDStr + " " + Hex0(CType(ModbusArray(7 + n), Byte))
+                ModbusCMDStr = ModbusCMDStr + " " + Hex0(ModbusArray(7 + n))
             Next
         End If
 
@@ -740,17 +740,15 @@ Public Class Form1
         ' not fit the Byte target.
         iUpdateMode = CType("&h" + dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_ECAT_UPDATEMODE).Value, Byte)
 
-        Dim bCMDX As Byte
-        Dim bCMDXTemp As Integer
+        Dim bCMDX As Integer
         ' Behavior list index n maps to the bit value 2^(n-1), and index 0 to 0. "0x08 State
         ' Change" is index 4 and gives 8.
         For n = 0 To CMD_TYPENUM - 1 Step 1
             If dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_ECAT_CMDX).Value = sCMDXTypeStr(n) Then
-                bCMDX = n
                 If (n > 0) Then
-                    bCMDXTemp = 2 ^ (n - 1)
+                    bCMDX = 2 ^ (n - 1)
                 Else
-                    bCMDXTemp = 0
+                    bCMDX = 0
                 End If
                 Exit For
             End If
@@ -768,7 +766,7 @@ Public Class Form1
         ' The line ends with PDO slot, update mode and behavior bit, each as two hex digits
         ' followed by a comma. With the defaults, the example becomes "01 03 00 64 00 02, 02, 00,
         ' 00,", the same form the delay lines and the default table use.
-        ModbusCMDStr = ModbusCMDStr + ", " + Hex0(sModCMDInfo(iCMDIndex)._iPDOAddr) + ", " + Hex0(iUpdateMode) + ", " + Hex0(bCMDXTemp) + ","
+        ModbusCMDStr = ModbusCMDStr + ", " + Hex0(sModCMDInfo(iCMDIndex)._iPDOAddr) + ", " + Hex0(iUpdateMode) + ", " + Hex0(bCMDX) + ","
 
         Dim iCMDDelay As Integer = CType(dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_DELAY).Value, Integer)
         dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_MODBUS_COMMANSTR).Value = ModbusCMDStr
@@ -791,7 +789,7 @@ Public Class Form1
         sModCMDInfo(iCMDIndex)._iPDOSizeOfWord = u16Len
         sModCMDInfo(iCMDIndex)._bDataDir = bDataDir
         sModCMDInfo(iCMDIndex)._iUpdateMode = iUpdateMode
-        sModCMDInfo(iCMDIndex)._iCMDX = bCMDXTemp
+        sModCMDInfo(iCMDIndex)._iCMDX = bCMDX
         sModCMDInfo(iCMDIndex)._iCMDDelay = iCMDDelay
 
         dvgProperty.Item(COLINDEX_VALUE, ROWINDEX_ECAT_PDOADDR).Value = sModCMDInfo(iCMDIndex)._iPDOAddr
@@ -1084,12 +1082,12 @@ Public Class Form1
                 For i = 0 To (sModCMDInfo(n)._iPDOSizeOfWord - 1) Step 1
                     KeyName = "RXPDONAME"
                     DefaultVal = ""
-                    nRead = GetPrivateProfileString(KeyName, "OUT" + Hex0(CType(iRXPDOIndex + i, Byte)), DefaultVal, sContent, 255, sFileName)
+                    nRead = GetPrivateProfileString(KeyName, "OUT" + Hex0(iRXPDOIndex + i), DefaultVal, sContent, 255, sFileName)
                     ' A missing name falls back to the default label. Names are keyed by slot,
                     ' which matches because the counters advance exactly as when the entries were
                     ' added.
                     If sContent.Replace(vbNullChar, "") = "" Then
-                        tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes.Add("OUT" + Hex0(CType(iRXPDOIndex + i, Byte)))
+                        tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes.Add("OUT" + Hex0(iRXPDOIndex + i))
                     Else
                         tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes.Add(sContent.Replace(vbNullChar, ""))
                     End If
@@ -1107,9 +1105,9 @@ Public Class Form1
                 For i = 0 To (sModCMDInfo(n)._iPDOSizeOfWord - 1) Step 1
                     KeyName = "TXPDONAME"
                     DefaultVal = ""
-                    nRead = GetPrivateProfileString(KeyName, "IN" + Hex0(CType(iTXPDOIndex + i, Byte)), DefaultVal, sContent, 255, sFileName)
+                    nRead = GetPrivateProfileString(KeyName, "IN" + Hex0(iTXPDOIndex + i), DefaultVal, sContent, 255, sFileName)
                     If sContent.Replace(vbNullChar, "") = "" Then
-                        tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes.Add("IN" + Hex0(CType(iTXPDOIndex + i, Byte)))
+                        tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes.Add("IN" + Hex0(iTXPDOIndex + i))
                     Else
                         tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes.Add(sContent.Replace(vbNullChar, ""))
                     End If
@@ -1215,12 +1213,12 @@ Public Class Form1
         ' the slot in hex. ImportSetting reads them back from slot 2 on.
         For i = 0 To (iTXPDOIndex - 1) Step 1
             KeyName = "TXPDONAME"
-            KeySetting = "IN" + Hex0(CType(i, Byte))
+            KeySetting = "IN" + Hex0(i)
             nWrite = WritePrivateProfileString(KeyName, KeySetting, tvPDOInfo.Nodes(0).Nodes(TREE_TXNODE_INDEX).Nodes(i).Text, sFileName)
         Next
         For i = 0 To (iRXPDOIndex - 1) Step 1
             KeyName = "RXPDONAME"
-            KeySetting = "OUT" + Hex0(CType(i, Byte))
+            KeySetting = "OUT" + Hex0(i)
             nWrite = WritePrivateProfileString(KeyName, KeySetting, tvPDOInfo.Nodes(0).Nodes(TREE_RXNODE_INDEX).Nodes(i).Text, sFileName)
         Next
     End Sub
@@ -1249,7 +1247,7 @@ Public Class Form1
                 ' Each delay becomes extra "FF 06 00 01 00 xx" lines whose value byte is the delay
                 ' in ms, at most 255 per line.
                 If (sModCMDInfo(i)._iCMDDelay > 0 And sModCMDInfo(i)._iCMDDelay < 256) Then
-                    sCOMSENDBUF = sCOMSENDBUF + "FF 06 00 01 00 " + Hex0(CType(sModCMDInfo(i)._iCMDDelay, Byte)) + ", 02, 00, 00," + vbCr
+                    sCOMSENDBUF = sCOMSENDBUF + "FF 06 00 01 00 " + Hex0(sModCMDInfo(i)._iCMDDelay) + ", 02, 00, 00," + vbCr
                 ElseIf (sModCMDInfo(i)._iCMDDelay > 255 And sModCMDInfo(i)._iCMDDelay <= 2000) Then
                     ' Longer delays are split into 100 ms lines (value 64 hex) plus one line for
                     ' any remainder. For example, 350 ms gives 64, 64, 64, 32. The number of lines
@@ -1258,7 +1256,7 @@ Public Class Form1
                         sCOMSENDBUF = sCOMSENDBUF + "FF 06 00 01 00 " + Hex0(100) + ", 02, 00, 00," + vbCr
                     Next
                     If ((sModCMDInfo(i)._iCMDDelay Mod 100) <> 0) Then
-                        sCOMSENDBUF = sCOMSENDBUF + "FF 06 00 01 00 " + Hex0(CType(sModCMDInfo(i)._iCMDDelay Mod 100, Byte)) + ", 02, 00, 00," + vbCr
+                        sCOMSENDBUF = sCOMSENDBUF + "FF 06 00 01 00 " + Hex0(sModCMDInfo(i)._iCMDDelay Mod 100) + ", 02, 00, 00," + vbCr
                     End If
                 End If
 
@@ -1317,7 +1315,7 @@ Public Class Form1
             ' characters, each followed by the console delay. 20 characters give chunks 1–8, 9–16
             ' and 17–20. i * 8 never exceeds length − 1, so the progress value stays within
             ' Maximum.
-            For i = 0 To (-Int(-(Val(Len(sCOMSENDBUF)) / 8)) - 1) Step 1  '8 Character
+            For i = 0 To (-Int(-(Len(sCOMSENDBUF) / 8)) - 1) Step 1  '8 Character
                 SendConsoleCMD(Mid(sCOMSENDBUF, (i * 8) + 1, 8))
                 ToolStripProgressBar1.Value = i * 8
                 Application.DoEvents()
@@ -1346,31 +1344,26 @@ Public Class Form1
         Dim xmlPDOElem, xmlIndexElem, xmlNameElem As XmlElement
 
         Dim texlist As String = My.Resources.ECAT_2610.ToString
-        Dim sPDOType As String
         Dim sPDOSize As String = ""
         Dim u8PDOSize As Byte
         Dim u8PDOType As Byte
 
         ' WORD and BITARR16 give one 16-bit entry per slot (u8PDOSize 1). BYTE and BITARR8 split
         ' each slot into two 8-bit entries, _L then _H (u8PDOSize 2).
-        Select Case Val(cbxPDODataType.SelectedIndex)
+        Select Case cbxPDODataType.SelectedIndex
             Case ESI_PDO_DATATYPE_BYTE
-                sPDOType = "BYTE"
                 u8PDOSize = 2
                 u8PDOType = 0
                 sPDOSize = "8"
             Case ESI_PDO_DATATYPE_WORD
-                sPDOType = "UINT"
                 u8PDOSize = 1
                 u8PDOType = 0
                 sPDOSize = "16"
             Case ESI_PDO_DATATYPE_BITARR8
-                sPDOType = "BITARR8"
                 u8PDOSize = 2
                 u8PDOType = 1
                 sPDOSize = "8"
             Case ESI_PDO_DATATYPE_BITARR16
-                sPDOType = "BITARR16"
                 u8PDOSize = 1
                 u8PDOType = 1
                 sPDOSize = "16"

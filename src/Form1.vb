@@ -612,8 +612,8 @@ Public Class Form1
     ''' Two uppercase hex digits, e.g. 10 gives "0A". The parameter is a Byte, so callers must pass
     ''' 0–255.
     ''' </summary>
-    Public Function Hex0(ByVal Val As Byte) As String
-        Return (Hex(Val).PadLeft(2, "0"c))
+    Public Function Hex0(ByVal bValue As Byte) As String
+        Return (Hex(bValue).PadLeft(2, "0"c))
     End Function
     ''' <summary>
     ''' Rebuilds the entry at sModCMDInfo(iCMDIndex) from the grid and writes the derived command
@@ -959,118 +959,118 @@ Public Class Form1
     ''' CMDNUM must be read before the per-command loop it bounds.
     ''' </summary>
     Private Sub ImportSetting(ByVal sFileName As String)
-        Dim ModbsuCMDINI As String
+        Dim ModbusCMDINI As String
         Dim KeyName, DefaultVal As String
         Dim nRead As Long
         Dim n, i As Integer
         Dim sContent As String
 
         SoftwareInit()
-        ModbsuCMDINI = New String(CType(vbNullChar, Char), 255)
+        ModbusCMDINI = New String(CType(vbNullChar, Char), 255)
         sContent = New String(CType(vbNullChar, Char), 255)
         DefaultVal = ""
-        nRead = GetPrivateProfileString("SOFTWARE", "CONSOLE", DefaultVal, ModbsuCMDINI, 255, sFileName)
+        nRead = GetPrivateProfileString("SOFTWARE", "CONSOLE", DefaultVal, ModbusCMDINI, 255, sFileName)
         ' Val stops at the first non-numeric character, so the buffer's null padding does not
         ' matter for numbers. A missing key reads as 0, and tbxCOMNum_TextChanged raises a COM
         ' number of 0 to 1.
-        tbxCOMNum.Text = Val(ModbsuCMDINI)
+        tbxCOMNum.Text = Val(ModbusCMDINI)
 
         'SETTING
         'Baudrate
         KeyName = "BAUDRATE"
         DefaultVal = ""
-        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbsuCMDINI, 255, sFileName)
+        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbusCMDINI, 255, sFileName)
         ' Setting SelectedIndex raises the change handlers that rebuild sBaud, sParity and
         ' sStopBit for the download header.
-        cbxBaud.SelectedIndex = Val(ModbsuCMDINI)
+        cbxBaud.SelectedIndex = Val(ModbusCMDINI)
 
         'Parity
         KeyName = "PARITY"
         DefaultVal = ""
-        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbsuCMDINI, 255, sFileName)
-        cbxParity.SelectedIndex = Val(ModbsuCMDINI)
+        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbusCMDINI, 255, sFileName)
+        cbxParity.SelectedIndex = Val(ModbusCMDINI)
 
         'DataSize
         KeyName = "DATASIZE"
         DefaultVal = ""
-        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbsuCMDINI, 255, sFileName)
-        cbxDSize.SelectedIndex = Val(ModbsuCMDINI)
+        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbusCMDINI, 255, sFileName)
+        cbxDSize.SelectedIndex = Val(ModbusCMDINI)
 
         'StopBit
         KeyName = "STOPBIT"
         DefaultVal = ""
-        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbsuCMDINI, 255, sFileName)
-        cbxStopbit.SelectedIndex = Val(ModbsuCMDINI)
+        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbusCMDINI, 255, sFileName)
+        cbxStopbit.SelectedIndex = Val(ModbusCMDINI)
 
         'CMDNUM
         KeyName = "CMDNUM"
         DefaultVal = ""
-        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbsuCMDINI, 255, sFileName)
-        iCMDIndex = Val(ModbsuCMDINI)
+        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbusCMDINI, 255, sFileName)
+        iCMDIndex = Val(ModbusCMDINI)
 
         KeyName = "TIMEOUTMS"
         DefaultVal = ""
-        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbsuCMDINI, 255, sFileName)
+        nRead = GetPrivateProfileString("SETTING", KeyName, DefaultVal, ModbusCMDINI, 255, sFileName)
         ' A missing timeout reads 0 and is raised to 10 by tbxTimeout_TextChanged.
-        tbxTimeout.Text = Val(ModbsuCMDINI)
+        tbxTimeout.Text = Val(ModbusCMDINI)
 
         ' Sections are named "0", "1" and so on by command index, as ExportSetting writes them.
         For n = 0 To (iCMDIndex - 1) Step 1
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "NETID", DefaultVal, ModbsuCMDINI, 255, sFileName)
-            sModCMDInfo(n)._bNetID = Val(ModbsuCMDINI)
+            nRead = GetPrivateProfileString(KeyName, "NETID", DefaultVal, ModbusCMDINI, 255, sFileName)
+            sModCMDInfo(n)._bNetID = Val(ModbusCMDINI)
 
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "FC", DefaultVal, ModbsuCMDINI, 255, sFileName)
-            sModCMDInfo(n)._bFunctionNo = Val(ModbsuCMDINI)
+            nRead = GetPrivateProfileString(KeyName, "FC", DefaultVal, ModbusCMDINI, 255, sFileName)
+            sModCMDInfo(n)._bFunctionNo = Val(ModbusCMDINI)
 
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "ADDRESS", DefaultVal, ModbsuCMDINI, 255, sFileName)
-            sModCMDInfo(n)._iModAddr = Val(ModbsuCMDINI)
+            nRead = GetPrivateProfileString(KeyName, "ADDRESS", DefaultVal, ModbusCMDINI, 255, sFileName)
+            sModCMDInfo(n)._iModAddr = Val(ModbusCMDINI)
 
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "LEN", DefaultVal, ModbsuCMDINI, 255, sFileName)
-            sModCMDInfo(n)._iLen = Val(ModbsuCMDINI)
+            nRead = GetPrivateProfileString(KeyName, "LEN", DefaultVal, ModbusCMDINI, 255, sFileName)
+            sModCMDInfo(n)._iLen = Val(ModbusCMDINI)
 
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "DATADIR", DefaultVal, ModbsuCMDINI, 255, sFileName)
-            sModCMDInfo(n)._bDataDir = Val(ModbsuCMDINI)
+            nRead = GetPrivateProfileString(KeyName, "DATADIR", DefaultVal, ModbusCMDINI, 255, sFileName)
+            sModCMDInfo(n)._bDataDir = Val(ModbusCMDINI)
 
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "PDOADDR", DefaultVal, ModbsuCMDINI, 255, sFileName)
-            sModCMDInfo(n)._iPDOAddr = Val(ModbsuCMDINI)
+            nRead = GetPrivateProfileString(KeyName, "PDOADDR", DefaultVal, ModbusCMDINI, 255, sFileName)
+            sModCMDInfo(n)._iPDOAddr = Val(ModbusCMDINI)
 
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "PDOSIZE", DefaultVal, ModbsuCMDINI, 255, sFileName)
-            sModCMDInfo(n)._iPDOSizeOfWord = Val(ModbsuCMDINI)
+            nRead = GetPrivateProfileString(KeyName, "PDOSIZE", DefaultVal, ModbusCMDINI, 255, sFileName)
+            sModCMDInfo(n)._iPDOSizeOfWord = Val(ModbusCMDINI)
 
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "UPDATEMODE", DefaultVal, ModbsuCMDINI, 255, sFileName)
-            sModCMDInfo(n)._iUpdateMode = Val(ModbsuCMDINI)
+            nRead = GetPrivateProfileString(KeyName, "UPDATEMODE", DefaultVal, ModbusCMDINI, 255, sFileName)
+            sModCMDInfo(n)._iUpdateMode = Val(ModbusCMDINI)
 
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "CMDX", DefaultVal, ModbsuCMDINI, 255, sFileName)
-            sModCMDInfo(n)._iCMDX = Val(ModbsuCMDINI)
+            nRead = GetPrivateProfileString(KeyName, "CMDX", DefaultVal, ModbusCMDINI, 255, sFileName)
+            sModCMDInfo(n)._iCMDX = Val(ModbusCMDINI)
 
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "RAW", DefaultVal, ModbsuCMDINI, 255, sFileName)
+            nRead = GetPrivateProfileString(KeyName, "RAW", DefaultVal, ModbusCMDINI, 255, sFileName)
             ' String values keep the buffer's null padding, so it is removed here.
-            sModCMDInfo(n)._sModbusCMD = ModbsuCMDINI.Replace(vbNullChar, "")
+            sModCMDInfo(n)._sModbusCMD = ModbusCMDINI.Replace(vbNullChar, "")
 
             KeyName = CType(n, String)
             DefaultVal = ""
-            nRead = GetPrivateProfileString(KeyName, "CMDDelay", DefaultVal, ModbsuCMDINI, 255, sFileName)
-            sModCMDInfo(n)._iCMDDelay = Val(ModbsuCMDINI)
+            nRead = GetPrivateProfileString(KeyName, "CMDDelay", DefaultVal, ModbusCMDINI, 255, sFileName)
+            sModCMDInfo(n)._iCMDDelay = Val(ModbusCMDINI)
 
             If (sModCMDInfo(n)._iCMDDelay > 0 And sModCMDInfo(n)._iCMDDelay < 256) Then
                 iCMDDelayIndex = iCMDDelayIndex + 1
@@ -1338,12 +1338,12 @@ Public Class Form1
     ''' </summary>
     Private Sub CreateESIxmlToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles CreateESIxmlToolStripMenuItem.Click
         Dim xmlDocc As XmlDocument = New XmlDocument()
-        Dim xmlSize As XmlElement
+        Dim xmlCoEElem As XmlElement
         Dim i As Integer
         Dim xmlDScrElem, xmlDSurElem, xmlDStbElem, xmlNameSurNode, xmlDTyeElem, xmlDescRoot As XmlElement
         Dim xmlPDOElem, xmlIndexElem, xmlNameElem As XmlElement
 
-        Dim texlist As String = My.Resources.ECAT_2610.ToString
+        Dim sESITemplate As String = My.Resources.ECAT_2610
         Dim sPDOSize As String = ""
         Dim u8PDOSize As Byte
         Dim u8PDOType As Byte
@@ -1370,7 +1370,7 @@ Public Class Form1
         End Select
 
 
-        xmlDocc.LoadXml(texlist)
+        xmlDocc.LoadXml(sESITemplate)
         xmlDescRoot = xmlDocc.SelectSingleNode("EtherCATInfo/Descriptions/Devices/Device")
 
         'Create TxPDO Block
@@ -2026,8 +2026,8 @@ Public Class Form1
         End If
 
 
-        xmlSize = xmlDocc.SelectSingleNode("EtherCATInfo/Descriptions/Devices/Device/Mailbox/CoE")
-        xmlSize.Attributes("PdoUpload").Value = "0"
+        xmlCoEElem = xmlDocc.SelectSingleNode("EtherCATInfo/Descriptions/Devices/Device/Mailbox/CoE")
+        xmlCoEElem.Attributes("PdoUpload").Value = "0"
         xmlDocc.Save(Application.StartupPath + "\" + "ECAT-2610-new.xml")
         ToolStripStatusLabel3.Text = "Generate the ESI file to ...\ECAT-2610-new.xml Successfully"
     End Sub
@@ -2037,9 +2037,9 @@ Public Class Form1
     ''' TextChanged and calls this again, so lines are dropped one per pass. MaxLength on the box
     ''' does not limit text set from code.
     ''' </summary>
-    Private Function CountLinesTextbox(ByVal strText As System.Windows.Forms.TextBox) As Long
+    Private Function CountLinesTextbox(ByVal tbxText As System.Windows.Forms.TextBox) As Long
         Dim nLines As Integer
-        For Each line As String In strText.Lines
+        For Each line As String In tbxText.Lines
             nLines += 1
         Next
         ReadCount = ReadCount + 1

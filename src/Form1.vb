@@ -594,20 +594,26 @@ Public Class Form1
 
         iCMDIndex = iCMDIndex + 1
 
-        ' Counts the extra delay lines the download inserts after this command: one for 1–255 ms,
-        ' ceil(delay / 100) for 256–2000 ms. Example: 350 ms gives 4, three of 100 and one of 50.
-        ' The total goes into the line count of the download header, so this rule must match the
-        ' splitting in DownloadToolStripMenuItem_Click.
-        If (bCMDDelay > 0 And bCMDDelay < 256) Then
-            iCMDDelayIndex = iCMDDelayIndex + 1
-        ElseIf (bCMDDelay > 255 And bCMDDelay <= 2000) Then
-            iCMDDelayIndex = iCMDDelayIndex + CInt(Math.Ceiling(bCMDDelay / 100))
-        End If
+        iCMDDelayIndex = iCMDDelayIndex + CountDelayLines(bCMDDelay)
 
         ' Prepares the next entry, so the grid shows its PDO address and command string.
         UpdateModbusCMDTable()
 
     End Sub
+    ''' <summary>
+    ''' Counts the extra delay lines the download inserts after a command: one for 1–255 ms,
+    ''' ceil(delay / 100) for 256–2000 ms. Example: 350 ms gives 4, three of 100 and one of 50.
+    ''' The total goes into the line count of the download header, so this rule must match the
+    ''' splitting in DownloadToolStripMenuItem_Click. ADD and Import both count through it.
+    ''' </summary>
+    Private Function CountDelayLines(ByVal bCMDDelay As Integer) As Integer
+        If (bCMDDelay > 0 And bCMDDelay < 256) Then
+            Return 1
+        ElseIf (bCMDDelay > 255 And bCMDDelay <= 2000) Then
+            Return CInt(Math.Ceiling(bCMDDelay / 100))
+        End If
+        Return 0
+    End Function
     ''' <summary>
     ''' Two uppercase hex digits, e.g. 10 gives "0A". The parameter is a Byte, so callers must pass
     ''' 0–255.
@@ -1072,11 +1078,7 @@ Public Class Form1
             nRead = GetPrivateProfileString(KeyName, "CMDDelay", DefaultVal, ModbusCMDINI, 255, sFileName)
             sModCMDInfo(n)._iCMDDelay = Val(ModbusCMDINI)
 
-            If (sModCMDInfo(n)._iCMDDelay > 0 And sModCMDInfo(n)._iCMDDelay < 256) Then
-                iCMDDelayIndex = iCMDDelayIndex + 1
-            ElseIf (sModCMDInfo(n)._iCMDDelay > 255 And sModCMDInfo(n)._iCMDDelay <= 2000) Then
-                iCMDDelayIndex = iCMDDelayIndex + CInt(Math.Ceiling(sModCMDInfo(n)._iCMDDelay / 100))
-            End If
+            iCMDDelayIndex = iCMDDelayIndex + CountDelayLines(sModCMDInfo(n)._iCMDDelay)
 
             If (sModCMDInfo(n)._bDataDir <> 0) Then
                 For i = 0 To (sModCMDInfo(n)._iPDOSizeOfWord - 1) Step 1
@@ -1251,7 +1253,7 @@ Public Class Form1
                 ElseIf (sModCMDInfo(i)._iCMDDelay > 255 And sModCMDInfo(i)._iCMDDelay <= 2000) Then
                     ' Longer delays are split into 100 ms lines (value 64 hex) plus one line for
                     ' any remainder. For example, 350 ms gives 64, 64, 64, 32. The number of lines
-                    ' must equal what btnAddCMD_Click added to iCMDDelayIndex.
+                    ' must equal what CountDelayLines counted into iCMDDelayIndex.
                     For iDelay = 0 To (CInt(Math.Floor(sModCMDInfo(i)._iCMDDelay / 100)) - 1) Step 1  'Add 100mS CMD
                         sCOMSENDBUF = sCOMSENDBUF + "FF 06 00 01 00 " + Hex0(100) + ", 02, 00, 00," + vbCr
                     Next
